@@ -4,7 +4,7 @@ Class iaxManager
 
 #Region "iaxVariables"
     Friend WithEvents timer As New System.Windows.Forms.Timer
-    Friend WithEvents iax As New JalsaVex.IAXClientWrapper.IaxClient
+    Friend WithEvents iax As New VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper
 #End Region
 
     Friend Shared initialized As Boolean = False
@@ -44,12 +44,12 @@ Class iaxManager
                 service = enumerator.Current.value
 
                 'Use the call info to set the status correct
-                Dim tmpCallStatus As JalsaVex.IAXClientWrapper.IaxClient.callInfo = iax.getCallInfo(service.callno)
+                Dim tmpCallStatus As VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper.callInfo = iax.getCallInfo(service.callno)
 
                 'Figure out if we are still connected
-                If service.callno >= 0 AndAlso service.lastattempt.AddSeconds(10) < Now AndAlso (tmpCallStatus.callstatus And JalsaVex.IAXClientWrapper.CallState.Registered) <= 0 Then
+                If service.callno >= 0 AndAlso service.lastattempt.AddSeconds(10) < Now AndAlso (tmpCallStatus.callstatus And VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper.CallStates.IAXC_CALL_STATE_ACTIVE) <= 0 Then
                     ' Reached when a call has a number, its last attempt is over 10 seconds old
-                    ' (40 ticks at 250 ms), and the call info lacks the Registered flag. -1 marks
+                    ' (40 ticks at 250 ms), and the call info lacks the ACTIVE flag. -1 marks
                     ' no call, and the connect logic dials only when callno is negative.
                     service.callno = -1
                     If service.autoreconnect Then
@@ -63,7 +63,7 @@ Class iaxManager
                 If service.desireconnection Then
                     ' Registration ends the connect attempt and restarts the silence clock, so a
                     ' fresh connection is not treated as quiet.
-                    If (tmpCallStatus.callstatus And JalsaVex.IAXClientWrapper.CallState.Registered) <> 0 Then
+                    If (tmpCallStatus.callstatus And VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper.CallStates.IAXC_CALL_STATE_ACTIVE) <> 0 Then
                         lastAudio = Now
                         service.lastconnected = Now
                         service.desireconnection = False
@@ -98,7 +98,7 @@ Class iaxManager
                 ' Drops a registered call whose netstats have gone quiet. With laststatus 31
                 ' seconds old the call is dropped; at 48 hours old (the reset value) it is not.
                 ' The reset stops it being dropped again until stats resume.
-                If ((tmpCallStatus.callstatus And JalsaVex.IAXClientWrapper.CallState.Registered) <> 0) AndAlso (service.laststatus.AddSeconds(30) < Now) AndAlso service.laststatus.AddHours(24) > Now AndAlso (service.callno >= 0 And service.callno <= My.Settings.maxOpenCalls) Then
+                If ((tmpCallStatus.callstatus And VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper.CallStates.IAXC_CALL_STATE_ACTIVE) <> 0) AndAlso (service.laststatus.AddSeconds(30) < Now) AndAlso service.laststatus.AddHours(24) > Now AndAlso (service.callno >= 0 And service.callno <= My.Settings.maxOpenCalls) Then
                     iax.dropCall(service.callno)
                     service.laststatus = Now.AddHours(-48)
                 End If
@@ -109,7 +109,7 @@ Class iaxManager
     Public Sub New()
         Randomize()
         If iax Is Nothing Then
-            iax = New JalsaVex.IAXClientWrapper.IaxClient
+            iax = New VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper
         End If
         setPorts()
         setMediaFormat()
@@ -123,13 +123,13 @@ Class iaxManager
     Public Sub initialize()
         Try
             ' If initialization throws, initialized stays False and the exception is not reported.
-            initialized = iax.initialize(CInt(My.Settings.maxOpenCalls))
+            initialized = iax.initialize(VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper.AudioTypes.AUDIO_INTERNAL_PA, CInt(My.Settings.maxOpenCalls))
         Catch ex As Exception
         End Try
     End Sub
 
     Private Sub setfilteroptions()
-        Dim tmpfilters As JalsaVex.IAXClientWrapper.FilterTypes
+        Dim tmpfilters As VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper.FilterTypes
         iax.set_filters(tmpfilters)
     End Sub
 
@@ -182,13 +182,14 @@ Class iaxManager
 
     Private Sub log(ByVal txt As String)
         messagequeue.Enqueue(txt)
+        Console.WriteLine(txt)
         'If we have exceeded the maximum queue size dequeue an object to keep it down
         If messagequeue.Count > My.Settings.maxtextqueuesize Then messagequeue.Dequeue()
     End Sub
 
-    Private Shared Sub iaxevents(ByVal sender As Object, ByVal evt As JalsaVex.IAXClientWrapper.IaxClient.VelretorIaxcEventArgsClass) Handles iax.IAXClientEvent
-        If evt.eventType = JalsaVex.IAXClientWrapper.EventTypes.iaxc_netstats_ev Then
-            Dim stats As JalsaVex.IAXClientWrapper.iaxc_ev_netstats = evt.iaxcEvent
+    Private Shared Sub iaxevents(ByVal sender As Object, ByVal evt As VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper.VelretorIaxcEventArgsClass) Handles iax.IAXClientEvent
+        If evt.eventType = VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper.EventTypes.IAXC_EVENT_NETSTAT Then
+            Dim stats As VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper.iaxc_ev_netstats = evt.iaxcEvent
             Dim tmpenum As IEnumerator = outboundservices.GetEnumerator
             tmpenum.Reset()
             Dim tmpservice As outboundservice

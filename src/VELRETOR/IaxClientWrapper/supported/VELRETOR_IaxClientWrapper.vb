@@ -389,6 +389,34 @@ Public Class VELRETOR_IaxClientWrapper
 
         End Try
     End Sub
+    Public Sub set_filters(ByVal filters As FilterTypes)
+        Try
+            iaxc_function_calls.iaxc_set_filters(filters)
+        Catch ex As Exception
+
+        End Try
+    End Sub
+    Public Sub set_preferred_source_udp_port(ByVal udpPort As Integer)
+        Try
+            iaxc_function_calls.iaxc_set_preferred_source_udp_port(udpPort)
+        Catch ex As Exception
+
+        End Try
+    End Sub
+    Public Sub set_speex_settings(ByVal decodeEnhance As Integer, ByVal quality As Single, ByVal bitrate As Integer, ByVal vbr As Integer, ByVal abr As Integer, ByVal complexity As Integer)
+        Try
+            iaxc_function_calls.iaxc_set_speex_settings(decodeEnhance, quality, bitrate, vbr, abr, complexity)
+        Catch ex As Exception
+
+        End Try
+    End Sub
+    Public Sub set_formats(ByVal preferred As Integer, ByVal allows As Integer)
+        Try
+            iaxc_function_calls.iaxc_set_formats(preferred, allows)
+        Catch ex As Exception
+
+        End Try
+    End Sub
     Public Sub sendDTMF(ByVal digit As Char)
         Try
 
