@@ -42,3 +42,13 @@ Class outboundservice
     Friend useonceextension As String
 
 End Class
+Module Program
+    'Starts the services manager, which runs everything from its timers, and runs the message loop.
+    <STAThread()> _
+    Sub Main()
+        'The workers report back on this thread, where the timers run and the dialog is shown.
+        System.Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
+        Dim manager As New JalsaVexServicesManager
+        Application.Run()
+    End Sub
+End Module

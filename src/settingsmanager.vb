@@ -314,7 +314,7 @@ Partial Friend Class JalsaVexServicesManager
                     log("Requesting connection information")
                     rtnupdateobj = ssupdatesobj.GETUPDATES(My.Settings.toolname, My.Settings.toolversion, "")
                 Catch ex As Exception
-                    datacontainer.failmessage = ex.Message
+                    newscontainer.failmessage = ex.Message
                     rtnupdateobj = Nothing  'makes sure the false response is handled.
                     log(ex.Message)
                 End Try
@@ -423,9 +423,9 @@ Partial Friend Class JalsaVexServicesManager
     End Function
     'handles logging into the domino server and retrieves session cookies that are used for session by the new web services.
     Friend Function getDominoSessionCookies() As Net.CookieCollection
-        'Submits a simple HTTP get request and retrieves the returned cookies.  It is submitted to the Secure Servers,
+        'Submits a simple HTTP post request and retrieves the returned cookies.  It is submitted to the configured server, the one the cookies are sent back to,
         'but the Domino Notes or Domino Web servers that host the sscomms.nsf databases should work the same way.
-        Dim servername As String = "https://secure.jalsavex.com"
+        Dim servername As String = "https://" & My.Settings.server
         Dim hdr As String()
         Dim rspcookies As String()
         Dim Cook As String
@@ -534,6 +534,7 @@ Partial Friend Class JalsaVexServicesManager
     Private Sub log(ByVal txt As String)
         'log text messages to the text queue
         messagequeue.Enqueue(txt)
+        Console.WriteLine(txt)
         ' Keeps the log bounded by dropping the oldest message. Only one is dropped per call, so a
         ' lowered maxtextqueuesize shrinks the queue one message at a time.
         If messagequeue.Count > My.Settings.maxtextqueuesize Then messagequeue.Dequeue()
