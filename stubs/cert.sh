@@ -1,0 +1,14 @@
+#!/usr/bin/env bash
+# Makes a self-signed certificate for localhost, once, for the stand-in's HTTPS listener on
+# port 443: puts it where Mono's HttpListener takes it and has Mono trust it. No key is committed.
+set -e
+dir="$HOME/.config/.mono/httplistener"
+[ -f "$dir/443.cer" ] && [ -f "$dir/443.pvk" ] && exit 0
+mkdir -p "$dir"
+tmp=$(mktemp -d)
+openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=localhost \
+  -addext subjectAltName=DNS:localhost -keyout "$tmp/key.pem" -out "$tmp/cert.pem" 2>/dev/null
+openssl x509 -in "$tmp/cert.pem" -outform DER -out "$dir/443.cer"
+openssl rsa -in "$tmp/key.pem" -outform PVK -pvk-none -out "$dir/443.pvk" 2>/dev/null
+cert-sync --quiet --user "$tmp/cert.pem"
+rm -rf "$tmp"
