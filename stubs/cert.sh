@@ -6,8 +6,15 @@ dir="$HOME/.config/.mono/httplistener"
 [ -f "$dir/443.cer" ] && [ -f "$dir/443.pvk" ] && exit 0
 mkdir -p "$dir"
 tmp=$(mktemp -d)
-openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=localhost \
-  -addext subjectAltName=DNS:localhost -keyout "$tmp/key.pem" -out "$tmp/cert.pem" 2>/dev/null
+# Mono hands the key's private values to its TLS at their full lengths, leading zero bytes and all,
+# and its TLS refuses such a key: make it again until d, dp, dq and qinv each fill their length.
+while :; do
+  openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=localhost \
+    -addext subjectAltName=DNS:localhost -keyout "$tmp/key.pem" -out "$tmp/cert.pem" 2>/dev/null
+  openssl rsa -in "$tmp/key.pem" -traditional -outform DER 2>/dev/null | openssl asn1parse -inform DER |
+    awk -F: '/INTEGER/ {n++; if ((n == 4 && length($NF) != 512) || (n >= 7 && length($NF) != 256)) bad = 1}
+      END {exit bad || n != 9}' && break
+done
 openssl x509 -in "$tmp/cert.pem" -outform DER -out "$dir/443.cer"
 openssl rsa -in "$tmp/key.pem" -outform PVK -pvk-none -out "$dir/443.pvk" 2>/dev/null
 cert-sync --quiet --user "$tmp/cert.pem"
