@@ -6,8 +6,7 @@ dir="$HOME/.config/.mono/httplistener"
 [ -f "$dir/443.cer" ] && [ -f "$dir/443.pvk" ] && exit 0
 mkdir -p "$dir"
 tmp=$(mktemp -d)
-# Mono hands the key's private values to its TLS at their full lengths, leading zero bytes and all,
-# and its TLS refuses such a key: make it again until d, dp, dq and qinv each fill their length.
+# Mono's TLS refuses a key whose d, dp, dq or qinv is short of full length: make such a key again.
 while :; do
   openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=localhost \
     -addext subjectAltName=DNS:localhost -keyout "$tmp/key.pem" -out "$tmp/cert.pem" 2>/dev/null
