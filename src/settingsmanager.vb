@@ -395,26 +395,28 @@ Partial Friend Class JalsaVexServicesManager
             myHttpWebRequest.Method = "GET"
             myHttpWebRequest.AllowAutoRedirect = True
             'Declare the myHttpWebResponse object.
-            Dim myHttpWebResponse As Net.HttpWebResponse = myHttpWebRequest.GetResponse()
-            'Validate the HTTP responce
-            If myHttpWebResponse.StatusCode = "200" Then
-                'proceed with reading the stream.
-                Dim Reader As New System.IO.StreamReader(myHttpWebResponse.GetResponseStream)
-                ' Every line is scanned, so the last "GMT:" line wins.
-                Do Until Reader.EndOfStream
-                    tmparray = Reader.ReadLine
-                    'proces the insoming data one line at a time
-                    If tmparray.StartsWith("GMT:") Then
-                        'get the time
-                        tmparray = Right(tmparray, Len(tmparray) - 4)
-                        ' DateTime.Parse uses the current culture. A parse error is caught below,
-                        ' and any time parsed from an earlier line is still returned.
-                        amplitudedate = DateTime.Parse(tmparray)
-                    End If
-                Loop
-            End If
-            'close the HTTP Connection
-            myHttpWebResponse.Close()
+            ' Using closes the response on every path, an error in the read or the parse included.
+            Using myHttpWebResponse As Net.HttpWebResponse = myHttpWebRequest.GetResponse()
+                'Validate the HTTP responce
+                If myHttpWebResponse.StatusCode = "200" Then
+                    'proceed with reading the stream.
+                    Dim Reader As New System.IO.StreamReader(myHttpWebResponse.GetResponseStream)
+                    ' Every line is scanned, so the last "GMT:" line wins.
+                    Do Until Reader.EndOfStream
+                        tmparray = Reader.ReadLine
+                        'proces the insoming data one line at a time
+                        If tmparray.StartsWith("GMT:") Then
+                            'get the time
+                            tmparray = Right(tmparray, Len(tmparray) - 4)
+                            ' DateTime.Parse uses the current culture. A parse error is caught below,
+                            ' and any time parsed from an earlier line is still returned.
+                            amplitudedate = DateTime.Parse(tmparray)
+                        End If
+                    Loop
+                End If
+                'close the HTTP Connection
+                myHttpWebResponse.Close()
+            End Using
         Catch ex As Exception
             ' Fetch and parse errors are recorded in the credentials failmessage.
             credscontainer.failmessage = ex.Message
@@ -481,31 +483,33 @@ Partial Friend Class JalsaVexServicesManager
                     If myHttpWebResponse.Headers.GetKey(j) = "Set-Cookie" Then
                         'We Start processing by assuming success (true)
                         perform = True
-                        Cook = myHttpWebResponse.Headers.Get(j)
-                        ' The first ";" segment is the name=value pair. Of the attributes after
-                        ' it, only path is applied, so expiry and other flags are dropped.
-                        hdr = Cook.Split(";")
-                        Cook = hdr(0)
-                        'Extract the name value pair.
-                        rspcookies = Cook.Split("=")
-                        ncookie = New Net.Cookie(rspcookies(0), rspcookies(1))
-                        ' The domain is the login host's authority, which CookieContainer.Add
-                        ' requires.
-                        ncookie.Domain = myHttpWebRequest.RequestUri.Authority
-                        For i = 1 To UBound(hdr)
-                            'Look for a path statement and apply it to the cookie data.
-                            rspcookies = hdr(i).Split("=")
-                            Select Case rspcookies(0).Trim
-                                Case "path"
-                                    ncookie.Path = rspcookies(1)
-                            End Select
+                        ' Get joins the response's Set-Cookie headers with commas; GetValues gives each apart.
+                        For Each Cook In myHttpWebResponse.Headers.GetValues(j)
+                            ' The first ";" segment is the name=value pair. Of the attributes after
+                            ' it, only path is applied, so expiry and other flags are dropped.
+                            hdr = Cook.Split(";")
+                            Cook = hdr(0)
+                            'Extract the name value pair; the value may itself hold "=".
+                            rspcookies = Cook.Split(New Char() {"="c}, 2)
+                            ncookie = New Net.Cookie(rspcookies(0), rspcookies(1))
+                            ' The domain is the login host's authority, which CookieContainer.Add
+                            ' requires.
+                            ncookie.Domain = myHttpWebRequest.RequestUri.Authority
+                            For i = 1 To UBound(hdr)
+                                'Look for a path statement and apply it to the cookie data.
+                                rspcookies = hdr(i).Split("=")
+                                Select Case rspcookies(0).Trim
+                                    Case "path"
+                                        ncookie.Path = rspcookies(1)
+                                End Select
+                            Next
+                            'set the cookie data in validation collection
+                            cookiecollection.Add(ncookie)
+                            'Only set this once, since each domino cookie set header is treated as a unique cookie
+                            'The last header set will be the return value for the response.
+                            cookiereturn = cookiecollection
+                            cookiereturnresult = True
                         Next
-                        'set the cookie data in validation collection
-                        cookiecollection.Add(ncookie)
-                        'Only set this once, since each domino cookie set header is treated as a unique cookie
-                        'The last header set will be the return value for the response.
-                        cookiereturn = cookiecollection
-                        cookiereturnresult = True
                     End If
                 Next
                 ' Success rests only on whether at least one Set-Cookie header came back. No

@@ -9,9 +9,10 @@
 ''' </summary>
 Public Module DominoStandIn
     Private datafolder As String
-    'session id -> user id of each session that the login issued
+    'session id and token -> user id of each session that the login issued
     Private ReadOnly sessions As New Hashtable
     Private Const SessionCookie As String = "DomAuthSessId"
+    Private Const TokenCookie As String = "LtpaToken"
     Private Const Soapenv As String = "http://schemas.xmlsoap.org/soap/envelope/"
     Private Const Soapenc As String = "http://schemas.xmlsoap.org/soap/encoding/"
     Private Const Xsi As String = "http://www.w3.org/2001/XMLSchema-instance"
@@ -79,7 +80,7 @@ Public Module DominoStandIn
         context.Response.Close()
     End Sub
 
-    'A known pair gets a fresh random session id in a cookie; anything else only gets a page.
+    'A known pair gets a fresh random session id and token in two cookies; anything else only gets a page.
     Private Function Login(ByVal body As String, ByVal response As HttpListenerResponse) As String
         Dim form As New Hashtable
         For Each pair As String In body.Split("&"c)
@@ -94,21 +95,24 @@ Public Module DominoStandIn
                 generator.GetBytes(random)
             End Using
             Dim sessionid As String = BitConverter.ToString(random).Replace("-", "")
+            Dim token As String = Convert.ToBase64String(random)
             SyncLock sessions
-                sessions(sessionid) = userid
+                sessions(sessionid & " " & token) = userid
             End SyncLock
             response.Headers.Add("Set-Cookie", SessionCookie & "=" & sessionid & "; path=/")
+            response.Headers.Add("Set-Cookie", TokenCookie & "=" & token & "; path=/")
             Return "<html><body>You are logged in.</body></html>"
         End If
         Return "<html><body>Invalid username or password was specified.</body></html>"
     End Function
 
-    'The user of the session cookie that the request carries, or Nothing.
+    'The user of the session and token cookies that the request carries, or Nothing.
     Private Function SessionUser(ByVal request As HttpListenerRequest) As String
         Dim cookie As Cookie = request.Cookies(SessionCookie)
-        If cookie Is Nothing Then Return Nothing
+        Dim token As Cookie = request.Cookies(TokenCookie)
+        If cookie Is Nothing OrElse token Is Nothing Then Return Nothing
         SyncLock sessions
-            Return sessions(cookie.Value)
+            Return sessions(cookie.Value & " " & token.Value)
         End SyncLock
     End Function
 

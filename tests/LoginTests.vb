@@ -21,8 +21,10 @@ Public Class LoginTests
         manager.stimer_tick(Nothing, Nothing)
         Assert.That(Stand.Pump(Function() manager.credscontainer.success))
         Assert.That(Stand.Logged(manager, "Credentials Established"))
-        Assert.That(manager.credscontainer.cookies.Count, [Is].EqualTo(1))
+        'both cookies of the response, the token whole with its "=" padding
+        Assert.That(manager.credscontainer.cookies.Count, [Is].EqualTo(2))
         Assert.That(manager.credscontainer.cookies(0).Domain, [Is].EqualTo("localhost"))
+        Assert.That(manager.credscontainer.cookies("LtpaToken").Value, [Does].Match("^[A-Za-z0-9+/]{22}==$"))
         Assert.That(manager.credscontainer.credsrequested, [Is].False)
     End Sub
 

@@ -51,4 +51,18 @@ Public Class ToneTests
             Assert.That(service.useonceextension, [Is].Null)
         Next
     End Sub
+
+    <Test>
+    Public Sub UnreadableToneTimesFreeTheirConnections()
+        Dim manager As JalsaVexServicesManager = Stand.NewManager()
+        Dim unreadable As New List(Of subscriptionclass)
+        For Each tonetag As String In New String() {"onefire", "twofire", "threefire"}
+            unreadable.Add(Watch(manager, tonetag, tonetag))
+            File.WriteAllText(Path.Combine(Stand.data, "tones", tonetag & ".txt"), "soon")
+        Next
+        CheckSubscriptions(manager)
+        For Each subscription As subscriptionclass In unreadable
+            Assert.That(subscription.errorcount, [Is].EqualTo(1))
+        Next
+    End Sub
 End Class
