@@ -1,6 +1,6 @@
 ''' <summary>
 ''' iaxclient.dll is a Windows DLL and is not on this machine, so every call into it fails inside
-''' the wrapper: the manager's rules still run, and a placed call gets the wrapper's default number 0.
+''' the wrapper: the manager's rules still run, and placing a call fails with -1.
 ''' </summary>
 Public Class IaxTests
     Private Function Service(ByVal name As String) As outboundservice
@@ -28,10 +28,10 @@ Public Class IaxTests
         Assert.That(north.lastattempt, [Is].EqualTo(Now).Within(TimeSpan.FromSeconds(5)))
         Assert.That(north.laststatus, [Is].EqualTo(Now.AddHours(-48)).Within(TimeSpan.FromSeconds(5)))
         Assert.That(north.useonceextension, [Is].EqualTo(""))
-        Assert.That(north.callno, [Is].EqualTo(0))
-        'the call is placed, so the next tick dials nothing within the grace time
+        'the dial failed in the wrapper, so no call number is kept and the next tick dials again
+        Assert.That(north.callno, [Is].EqualTo(-1))
         manager.timerTick(Nothing, Nothing)
-        Assert.That(iaxManager.messagequeue.Count, [Is].EqualTo(1))
+        Assert.That(iaxManager.messagequeue.Count, [Is].EqualTo(2))
     End Sub
 
     <Test>
@@ -60,13 +60,33 @@ Public Class IaxTests
         Assert.That(iaxManager.initialized, [Is].False)
         Assert.That(iax.getIaxcVersion(), [Is].EqualTo(""))
         Assert.That(iax.register("u", "p", "localhost"), [Is].EqualTo(-1))
-        Assert.That(iax.placeCall("u:p@localhost/10"), [Is].EqualTo(0))
+        Assert.That(iax.placeCall("u:p@localhost/10"), [Is].EqualTo(-1))
         Assert.That(iax.getCallInfo(99).callstatus, [Is].EqualTo(VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper.CallStates.IAXC_CALL_STATE_FREE))
         iax.sendDTMF("1"c)
         iax.sendText("hello")
         iax.setCallerId("Monitor", "100")
         iax.dropCall(0)
         Assert.That(iax.getCurrentOutputLevel(), [Is].EqualTo(0))
+        'the library's 32-bit sound structure: eight four-byte fields
+        Assert.That(Runtime.InteropServices.Marshal.SizeOf(GetType(VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper.iaxc_sound)), [Is].EqualTo(32))
+    End Sub
+
+    <Test>
+    Public Sub CallsLeftAloneOrFailedAreFreeForOtherThreads()
+        Dim iax As VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper = NewIaxManager().iax
+        'a free call is neither ringing nor active, so reject, answer and drop leave it; select and place fail in the DLL
+        Dim useCalls As Action = Sub()
+                                     iax.rejectCall(0)
+                                     iax.answerCall(0)
+                                     iax.dropCall(0)
+                                     iax.selectCall(0)
+                                     iax.placeCall("u:p@localhost/10")
+                                 End Sub
+        useCalls()
+        Dim other As New Threading.Thread(Sub() useCalls())
+        other.IsBackground = True
+        other.Start()
+        Assert.That(other.Join(5000), [Is].True)
     End Sub
 
     <Test>

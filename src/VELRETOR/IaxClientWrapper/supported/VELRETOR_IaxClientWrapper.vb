@@ -102,12 +102,12 @@ Public Class VELRETOR_IaxClientWrapper
         Dim devid As Integer
     End Structure
     Public Structure iaxc_sound
-        Dim dataAddr As Short
-        Dim length As Long
+        Dim dataAddr As Integer     'pointer
+        Dim length As Integer
         Dim malloced As Integer
         Dim channel As Integer
         Dim repeat As Integer
-        Dim position As Long
+        Dim position As Integer
         Dim id As Integer
         Dim addrOfNextSound As Integer
     End Structure
@@ -257,10 +257,11 @@ Public Class VELRETOR_IaxClientWrapper
 
         ''' <summary>
         ''' The ANSI copy stays referenced in numberptr so placeCall can pass its address to
-        ''' iaxc_call.
+        ''' iaxc_call. The copy of the slot's previous number is freed first.
         ''' </summary>
         Public Sub setnumber(ByVal n As String)
             number = n
+            If Not (numberptr = IntPtr.Zero) Then Marshal.FreeCoTaskMem(numberptr)
             numberptr = Marshal.StringToCoTaskMemAnsi(number)
         End Sub
     End Class
@@ -308,9 +309,14 @@ Public Class VELRETOR_IaxClientWrapper
         Public obj As Object
         Sub New(ByRef o As Object)
             MyBase.New()
-            objectptr = Marshal.AllocHGlobal(Marshal.SizeOf(o))
+            If TypeOf o Is String Then
+                ' A string is copied as ANSI text; SizeOf and StructureToPtr take only structures.
+                objectptr = Marshal.StringToHGlobalAnsi(o)
+            Else
+                objectptr = Marshal.AllocHGlobal(Marshal.SizeOf(o))
+                Marshal.StructureToPtr(o, objectptr, True)
+            End If
             obj = o
-            Marshal.StructureToPtr(o, objectptr, True)
         End Sub
     End Class
 #End Region
@@ -429,8 +435,8 @@ Public Class VELRETOR_IaxClientWrapper
 
     ''' <summary>
     ''' The ring keeps the most recent holders referenced. It has 51 slots, and the slot after the
-    ''' one just written is always cleared, so at most 50 are held. For example, writing slot 50
-    ''' wraps spot to 0 and empties slot 0.
+    ''' one just written is always cleared and its holder freed, so at most 50 are held. For
+    ''' example, writing slot 50 wraps spot to 0 and empties slot 0.
     ''' </summary>
     Public Sub sendText(ByVal text As String)
         Static RingBuff(50) As Object
@@ -443,6 +449,7 @@ Public Class VELRETOR_IaxClientWrapper
             If spot > UBound(RingBuff) Then
                 spot = 0
             End If
+            If Not RingBuff(spot) Is Nothing Then Marshal.FreeHGlobal(CType(RingBuff(spot), pointerholder).objectptr)
             RingBuff(spot) = Nothing
             iaxc_function_calls.iaxc_send_text(ptr.objectptr.ToInt32)
         Catch ex As Exception
@@ -451,15 +458,17 @@ Public Class VELRETOR_IaxClientWrapper
     End Sub
 
     ''' <summary>
-    ''' Releases the held copy of the sound definition before telling the library to stop it. On an
-    ''' exception the function returns 0, the Integer default.
+    ''' Takes the held copy of the sound definition out of the list, tells the library to stop it,
+    ''' then frees the copy. On an exception the function returns 0, the Integer default.
     ''' </summary>
     Public Function stopSound(ByVal soundid As Integer) As Integer
         Try
+            Dim held As pointerholder = ptrlist.Item("soundid:" & soundid.ToString)
             If ptrlist.ContainsKey("soundid:" & soundid.ToString) Then
                 ptrlist.Remove("soundid:" & soundid.ToString)
             End If
             Dim m As Integer = iaxc_function_calls.iaxc_stop_sound(soundid)
+            If Not held Is Nothing Then Marshal.FreeHGlobal(held.objectptr)
             Return m
         Catch ex As Exception
 
@@ -498,10 +507,11 @@ Public Class VELRETOR_IaxClientWrapper
             Try
                 Threading.Monitor.Enter(calls(number))
                 Dim m As Integer = iaxc_function_calls.iaxc_select_call(number)
-                Threading.Monitor.Exit(calls(number))
                 Return m
             Catch ex As Exception
 
+            Finally
+                Threading.Monitor.Exit(calls(number))
             End Try
         End If
     End Function
@@ -518,9 +528,10 @@ Public Class VELRETOR_IaxClientWrapper
                 'end call
                 iaxc_function_calls.iaxc_reject_call_number(number)
 
-                Threading.Monitor.Exit(calls(number))
             Catch ex As Exception
 
+            Finally
+                Threading.Monitor.Exit(calls(number))
             End Try
         End If
     End Sub
@@ -540,9 +551,10 @@ Public Class VELRETOR_IaxClientWrapper
                     iaxc_function_calls.iaxc_dump_call()
                 End If
 
-                Threading.Monitor.Exit(calls(number))
             Catch ex As Exception
 
+            Finally
+                Threading.Monitor.Exit(calls(number))
             End Try
         End If
     End Sub
@@ -558,9 +570,10 @@ Public Class VELRETOR_IaxClientWrapper
                 Dim m As Integer = calls(number).callstatus
                 If (m And CallStates.IAXC_CALL_STATE_RINGING) <= 0 Then Exit Sub
                 iaxc_function_calls.iaxc_answer_call(number)
-                Threading.Monitor.Exit(calls(number))
             Catch ex As Exception
 
+            Finally
+                Threading.Monitor.Exit(calls(number))
             End Try
         End If
     End Sub
@@ -572,18 +585,19 @@ Public Class VELRETOR_IaxClientWrapper
         Dim hr As Integer = 0
         Try
             free_call = iaxc_function_calls.iaxc_first_free_call
-            ' Returns -1 when no call is free or the free call cannot be selected. Otherwise
-            ' returns the index into calls.
+            ' Returns -1 when no call is free, the free call cannot be selected or the call
+            ' fails. Otherwise returns the index into calls.
             If free_call < 0 Then Return -1
             hr = iaxc_function_calls.iaxc_select_call(free_call)
             If hr < 0 Then Return -1
             calls(free_call).setnumber(number)
             iaxc_function_calls.iaxc_call(calls(free_call).numberptr.ToInt32)
             hr = iaxc_function_calls.iaxc_select_call(free_call)
-            Threading.Monitor.Exit(calls)
             Return free_call
         Catch ex As Exception
-
+            Return -1
+        Finally
+            Threading.Monitor.Exit(calls)
         End Try
     End Function
 
@@ -828,7 +842,7 @@ Public Class VELRETOR_IaxClientWrapper
         calls(evt.callno).localContext = evt.local_context
 
         Dim s As New iaxc_netstat
-        If (evt.state And 0) Then
+        If evt.state = CallStates.IAXC_CALL_STATE_FREE Then
             calls(evt.callno).videoFormat = 0
             calls(evt.callno).videoHeight = 0
             calls(evt.callno).videoWidth = 0
