@@ -175,7 +175,7 @@ Partial Friend Class JalsaVexServicesManager
     End Sub
     'Retrieves the necessary data to monitor the department.
     Private Sub GetDataBackgroundWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles GetDataBackgroundWorker.DoWork
-        Dim ConnectionTest As ssMonitorClient.DEPTMONITORINFOSET
+        Dim connectiondata As ssMonitorClient.DEPTMONITORINFOSET
         e.Result = Nothing
         'Only activated when datarequested is true
         'if credentials is recently not invalid, attempt to renew datarequested is true.
@@ -197,17 +197,16 @@ Partial Friend Class JalsaVexServicesManager
                 If datacontainer.attempts = Integer.MaxValue Then datacontainer.attempts = 0
                 datacontainer.success = False
                 datacontainer.lastattempt = Now()
-                ConnectionTest = Nothing
-                ConnectionTest = getConnectiondata()
-                If Not ConnectionTest Is Nothing Then
+                connectiondata = getConnectiondata()
+                If Not connectiondata Is Nothing Then
                     'success
-                    e.Result = ConnectionTest
+                    e.Result = connectiondata
                     ' The tick only clears success after refreshfrequency and never sets
                     ' datarequested again, so a new download starts only when datarequested is set
                     ' to True.
                     datacontainer.datarequested = False
                     datacontainer.attempts = 0
-                    datacontainer.data = ConnectionTest
+                    datacontainer.data = connectiondata
                     datacontainer.failmessage = ""
                     datacontainer.lastsuccess = Now
                     datacontainer.lastattempt = Now
@@ -237,7 +236,6 @@ Partial Friend Class JalsaVexServicesManager
     'handles obtaining user credentials in a background thread.
     Private Sub GetCredsBackgroundWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles getcredsbackgroundworker.DoWork
         e.Result = Nothing
-        Dim response As String = ""
         Dim success As Boolean = False
         'check to see when the last attempt was made.
         If credscontainer.lastattempt.AddSeconds(My.Settings.credsattemptretryseconds) < Now() Then
@@ -275,10 +273,8 @@ Partial Friend Class JalsaVexServicesManager
     End Sub
     Private Sub GetCredsBackgroundWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles getcredsbackgroundworker.RunWorkerCompleted
         'Display any errors
-        Dim response As String = ""
         If Not e.Result Is Nothing Then
-            response = "User ID or Password Error."
-            log(response)
+            log("User ID or Password Error.")
         Else
             ' This logs only after a login succeeds that was preceded by a recorded failure.
             ' Clearing failmessage makes it log once per recovery.
@@ -382,14 +378,13 @@ Partial Friend Class JalsaVexServicesManager
     Friend Function getToneTime(ByVal tonekey As String) As DateTime
         'Set base URL for JalsaVex Server
         Dim serverurl As String = "http://" & My.Settings.server
-        Dim tmparray As String
+        Dim textline As String
         'construct the tone time file url
         Dim timeurl As String = (serverurl & "/tones/" & tonekey & ".latest.html")
         'Buffer Values
-        Dim firsttime As Boolean = False
         ' DateTime(0) equals DateTime.MinValue. It is returned when the fetch fails or no "GMT:"
         ' line is found, so callers must read MinValue as no time.
-        Dim amplitudedate As New DateTime(0)
+        Dim tonetime As New DateTime(0)
         Try
             Dim myHttpWebRequest As Net.HttpWebRequest = Net.HttpWebRequest.Create(timeurl)
             myHttpWebRequest.Method = "GET"
@@ -398,19 +393,19 @@ Partial Friend Class JalsaVexServicesManager
             ' Using closes the response on every path, an error in the read or the parse included.
             Using myHttpWebResponse As Net.HttpWebResponse = myHttpWebRequest.GetResponse()
                 'Validate the HTTP responce
-                If myHttpWebResponse.StatusCode = "200" Then
+                If myHttpWebResponse.StatusCode = Net.HttpStatusCode.OK Then
                     'proceed with reading the stream.
                     Dim Reader As New System.IO.StreamReader(myHttpWebResponse.GetResponseStream)
                     ' Every line is scanned, so the last "GMT:" line wins.
                     Do Until Reader.EndOfStream
-                        tmparray = Reader.ReadLine
+                        textline = Reader.ReadLine
                         'proces the insoming data one line at a time
-                        If tmparray.StartsWith("GMT:") Then
+                        If textline.StartsWith("GMT:") Then
                             'get the time
-                            tmparray = Right(tmparray, Len(tmparray) - 4)
+                            textline = Right(textline, Len(textline) - 4)
                             ' DateTime.Parse uses the current culture. A parse error is caught below,
                             ' and any time parsed from an earlier line is still returned.
-                            amplitudedate = DateTime.Parse(tmparray)
+                            tonetime = DateTime.Parse(textline)
                         End If
                     Loop
                 End If
@@ -421,7 +416,7 @@ Partial Friend Class JalsaVexServicesManager
             ' Fetch and parse errors are recorded in the credentials failmessage.
             credscontainer.failmessage = ex.Message
         End Try
-        Return amplitudedate
+        Return tonetime
     End Function
     'handles logging into the domino server and retrieves session cookies that are used for session by the new web services.
     Friend Function getDominoSessionCookies() As Net.CookieCollection
@@ -439,11 +434,9 @@ Partial Friend Class JalsaVexServicesManager
         Dim i As Integer
         Dim j As Integer
         Dim ncookie As Net.Cookie
-        Dim LoginSuccess As Boolean = False
         Dim cookiecollection As New Net.CookieCollection
         Dim cookiereturn As Net.CookieCollection = Nothing
         Dim cookiereturnresult As Boolean = False
-        Dim validationresponse As Boolean = False
         Dim perform As Boolean = True
         'Perform the network credential validation process.
         If My.Settings.userid = "" Then perform = False
@@ -471,15 +464,11 @@ Partial Friend Class JalsaVexServicesManager
                 log("Connecting to server")
                 log("Waiting for credentials response")
                 Dim myHttpWebResponse As Net.HttpWebResponse = myHttpWebRequest.GetResponse()
-                Dim rcollection As Net.CookieCollection = myHttpWebResponse.Cookies
-                Dim oChain As Object
-                Dim rstream As System.IO.Stream = myHttpWebResponse.GetResponseStream
                 Dim HTTPReqResponse As System.Net.HttpWebResponse = myHttpWebRequest.GetResponse()
                 Dim stream As System.IO.Stream = HTTPReqResponse.GetResponseStream
                 Dim rtext As System.IO.StreamReader = New System.IO.StreamReader(stream)
                 Dim s As String = rtext.ReadToEnd
                 For j = 0 To myHttpWebResponse.Headers.Count - 1
-                    oChain = myHttpWebResponse.Headers.Get(j)
                     If myHttpWebResponse.Headers.GetKey(j) = "Set-Cookie" Then
                         'We Start processing by assuming success (true)
                         perform = True
@@ -542,7 +531,6 @@ Partial Friend Class JalsaVexServicesManager
         ' Keeps the log bounded by dropping the oldest message. Only one is dropped per call, so a
         ' lowered maxtextqueuesize shrinks the queue one message at a time.
         If messagequeue.Count > My.Settings.maxtextqueuesize Then messagequeue.Dequeue()
-        txt = ""
     End Sub
 End Class
 'Represents the lanbeTo Server connection credentials state structure
