@@ -123,7 +123,7 @@ Class iaxManager
     Public Sub initialize()
         Try
             ' If initialization throws, initialized stays False and the exception is not reported.
-            initialized = iax.initialize(VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper.AudioTypes.AUDIO_INTERNAL_PA, CInt(My.Settings.maxOpenCalls))
+            initialized = iax.initialize(VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper.AudioTypes.AUDIO_INTERNAL_PA, My.Settings.maxOpenCalls)
         Catch ex As Exception
         End Try
     End Sub
@@ -152,15 +152,15 @@ Class iaxManager
 
     Private Sub setMediaFormat()
         'needs to have the requested media formats set
-        Dim tmpAudio, tmpVideo As Integer
-        ' Only estbandwidth 2 selects the second format pair. Every other value uses the first.
+        Dim allowedformats, preferredformat As Integer
+        ' Only estbandwidth high selects the second format pair. Every other value uses the first.
         Select Case My.Settings.estbandwidth
-            Case 2
-                tmpVideo = 32
-                tmpAudio = 1855
+            Case estbandwidth.high
+                preferredformat = VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper.MediaFormats.IAXC_FORMAT_ADPCM
+                allowedformats = 1855
             Case Else
-                tmpVideo = 2
-                tmpAudio = 1811
+                preferredformat = VELRETOR.IaxClientWrapper.supported.VELRETOR_IaxClientWrapper.MediaFormats.IAXC_FORMAT_GSM
+                allowedformats = 1811
         End Select
         If My.Settings.speexwideband Then
             iax.set_speex_settings(1, -1.0F, 4, 1, 16000, 4)
@@ -168,7 +168,7 @@ Class iaxManager
             iax.set_speex_settings(1, -1.0F, -1, 0, 8000, 3)
         End If
         'Force use of non-general compressed formats
-        iax.set_formats(tmpVideo, tmpAudio)
+        iax.set_formats(preferredformat, allowedformats)
     End Sub
 
     Private Sub play(ByVal audiofile As String)
