@@ -486,7 +486,6 @@ Public Class VELRETOR_IaxClientWrapper
 
             Dim o As Object = soundDef
             Dim ptr As pointerholder = New pointerholder(o)
-            soundDef = o
             If useRingOutputDevice Then
                 ' 1 selects the ring output device and 0 the normal output.
                 m = iaxc_function_calls.iaxc_play_sound(ptr.objectptr.ToInt32, 1)
@@ -506,8 +505,7 @@ Public Class VELRETOR_IaxClientWrapper
         If number <= UBound(calls) And number >= LBound(calls) Then
             Try
                 Threading.Monitor.Enter(calls(number))
-                Dim m As Integer = iaxc_function_calls.iaxc_select_call(number)
-                Return m
+                Return iaxc_function_calls.iaxc_select_call(number)
             Catch ex As Exception
 
             Finally
@@ -626,7 +624,7 @@ Public Class VELRETOR_IaxClientWrapper
                 Next
                 calls = t
                 If captureEventHandle() Then
-                    i = iaxc_function_calls.iaxc_initialize(CType(connectiontype, Integer), MaxConcurrentCalls)
+                    i = iaxc_function_calls.iaxc_initialize(connectiontype, MaxConcurrentCalls)
                     ' A nonzero library result counts as True here, so any nonzero value means
                     ' failure.
                     If i Then Return False
@@ -761,7 +759,6 @@ Public Class VELRETOR_IaxClientWrapper
     ''' </summary>
     Private Function processEvent(ByVal srcPtr As Integer)
         Dim s As IntPtr = New IntPtr(srcPtr)
-        Dim nextptr As Integer = Marshal.ReadInt32(s, 0)
         Dim eventtype As Integer = Marshal.ReadInt32(s, 4)
         Dim evt As VelretorIaxcEventArgsClass
         Select Case eventtype
@@ -805,7 +802,6 @@ Public Class VELRETOR_IaxClientWrapper
     End Function
 
     Private Sub processEvent(ByVal evt As iaxc_ev_text)
-        Dim t As String = evt.text
         If evt.callno >= 0 And evt.callno <= My.Settings.maxOpenCalls Then
 
         End If
