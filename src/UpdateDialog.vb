@@ -60,8 +60,8 @@ Public Class UpdateDialog
                 writer.Close()
                 ' The wait cursor stays until DocumentCompleted resets it.
                 Me.Cursor = Cursors.WaitCursor
-                Dim url As New System.UriBuilder(Application.UserAppDataPath & "\update.html")
-                HtmlNews.Url = url.Uri
+                Dim fileurl As New System.UriBuilder(Application.UserAppDataPath & "\update.html")
+                HtmlNews.Url = fileurl.Uri
             End If
             If news.ISRTF Then
                 'Display Rich Text
@@ -99,8 +99,8 @@ Public Class UpdateDialog
                 writer.Flush()
                 writer.Close()
                 Me.Cursor = Cursors.WaitCursor
-                Dim url As New System.UriBuilder(Application.UserAppDataPath & "\update.html")
-                HtmlNews.Url = url.Uri
+                Dim fileurl As New System.UriBuilder(Application.UserAppDataPath & "\update.html")
+                HtmlNews.Url = fileurl.Uri
             End If
             If version.ISRTF Then
                 'Display Rich Text
